@@ -3,7 +3,7 @@ Imports updater
 Public Class frmUpdate
     Public WithEvents WUPD As New UpdateMe
     Private Sub WUPD_onCompleteUpdate(ByVal onok As Boolean) Handles WUPD.onCompleteUpdate
-
+        Me.Close()
     End Sub
     Private Sub WUPD_onStartUpdate(ByRef nCount As String, ByVal nTitle As String) Handles WUPD.onStartUpdate
         Me.Show()
