@@ -14,7 +14,7 @@ Public Class frmUpdate
         ' Value setter throws.
         ProgressBar1.Value = CInt(nCount)
     End Sub
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmUpdate_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         WUPD = New UpdateMe
         WUPD.SubRunUpdate(Application.StartupPath, "Alvodor Dictionary", "Wdic")
     End Sub
