@@ -29,9 +29,10 @@ Public Class UpdateMe
             Return
         End If
         For Each line As String In e.Result.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
-            Dim file As String = IO.Path.Combine(sPath, line.Substring(34))
+            Dim name As String = line.Substring(34)
+            Dim file As String = IO.Path.Combine(sPath, name)
             If Not IO.File.Exists(file) OrElse Not FileMD5(file).Equals(line.Substring(0, 32), StringComparison.OrdinalIgnoreCase) Then
-                lstFiles.Add(line.Substring(34))
+                lstFiles.Add(name)
             End If
         Next
         NextFile()
