@@ -1,5 +1,3 @@
-Imports System.Net
-
 ' Starts the built UpDatePro.exe with mono from a copy of its output folder, under the test command's Xvfb display.
 Public Class UpdateTests
     Implements IDisposable
